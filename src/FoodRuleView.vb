@@ -133,6 +133,8 @@ Public Class FoodRuleView
         _bDataBound = False
         bsFoodRule.DataSource = _presenter.SortedFoodRules
         bsProduct.DataSource = bsFoodRule
+        ' Mono drops the designer's DataMember, which it checks against the Type data source.
+        bsProduct.DataMember = "cFoodRuleProdList"
 
         Me.baseNavigatorUserControl.DisplayMember = "Name"
         Me.baseNavigatorUserControl.ValueMember = "ID"

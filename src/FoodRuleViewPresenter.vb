@@ -663,14 +663,14 @@ Public Class FoodRuleViewPresenter
                 ' A rule is current while its end date is today or later and historical only
                 ' when it ends before today, comparing dates without time; a rule ending today
                 ' is current.
-                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Where x.EndDt.Date >= Today.Date Order By x.FoodRuleName))
+                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Where x.EndDt.Date >= Today.Date Order By x.Name))
                 ' The chosen filter is kept in state alongside the dataset.
                 WorkItem.State.Item("FoodRulesDatasetFilter") = WICConstants.FoodRuleListType.CurrentFoodRules
             Case WICConstants.FoodRuleListType.HistoricalFR
-                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Where x.EndDt.Date < Today.Date Order By x.FoodRuleName))
+                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Where x.EndDt.Date < Today.Date Order By x.Name))
                 WorkItem.State.Item("FoodRulesDatasetFilter") = WICConstants.FoodRuleListType.HistoricalFR
             Case Else
-                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Order By x.FoodRuleName))
+                _sortedFoodRules = New ClientList(Of cFoodRule)((From x As cFoodRule In Me.FoodRules Order By x.Name))
                 WorkItem.State.Item("FoodRulesDatasetFilter") = WICConstants.FoodRuleListType.All
         End Select
     End Sub

@@ -140,7 +140,7 @@ Public Class RuleParticipantProfiles
             .ValueMember = "ID"
             .DisplayMember = "DisplayName"
             ' The assigned list is rebound for each rule selection.
-            Me.selPartProfiles.ToDataSource = _presenter.item(_presenter.SelectedFoodRule)
+            Me.selPartProfiles.ToDataSource = _presenter.SelectedParticipantProfiles(_presenter.SelectedFoodRule)
         End With
     End Sub
 

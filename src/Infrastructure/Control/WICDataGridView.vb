@@ -1,0 +1,159 @@
+Namespace Global.TALMEBEX.Infrastructure.Control
+
+    ''' <summary>
+    ''' The product's grid. Its columns come from the designer, and it tracks the row in edit and
+    ''' whether that row is valid for the view. A single item appended to the bound list becomes
+    ''' the current row (Mono's BindingSource.AddNew does not move there by itself).
+    ''' </summary>
+    Public Class WICDataGridView
+        Inherits DataGridView
+
+        Private _rowEditing As Integer = -1
+        Private _rowValid As Boolean = True
+        Private _listManager As CurrencyManager
+
+        Public Sub New()
+            MyBase.New()
+            Me.AutoGenerateColumns = False
+        End Sub
+
+        ''' <summary>
+        ''' The button that adds a row; the view handles its clicks.
+        ''' </summary>
+        Public Property AddRowButton() As Button
+
+        ''' <summary>
+        ''' The button that removes a row; the view handles its clicks.
+        ''' </summary>
+        Public Property RemoveRowButton() As Button
+
+        ''' <summary>
+        ''' The index of the row in edit, -1 when none.
+        ''' </summary>
+        Public Property RowEditing() As Integer
+            Get
+                Return _rowEditing
+            End Get
+            Set(ByVal value As Integer)
+                _rowEditing = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Whether the view found the row in edit valid.
+        ''' </summary>
+        Public Property RowValid() As Boolean
+            Get
+                Return _rowValid
+            End Get
+            Set(ByVal value As Boolean)
+                _rowValid = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Applies the product's plain grid style.
+        ''' </summary>
+        Public Sub SetGridStyle()
+            Me.EnableHeadersVisualStyles = False
+            Me.SelectionMode = DataGridViewSelectionMode.CellSelect
+            Me.RowHeadersVisible = True
+        End Sub
+
+        ''' <summary>
+        ''' The item bound to the row in edit, or Nothing when no row is in edit.
+        ''' </summary>
+        Public Function CurrentEditItem(Of T As Class)() As T
+            If _rowEditing < 0 OrElse _rowEditing >= Me.Rows.Count Then
+                Return Nothing
+            End If
+            Return TryCast(Me.Rows(_rowEditing).DataBoundItem, T)
+        End Function
+
+        Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
+            MyBase.OnCellBeginEdit(e)
+            If Not e.Cancel Then
+                _rowEditing = e.RowIndex
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Listens to the bound list once the grid has bound to it. The handler is (re)added after
+        ''' the grid's own, so the grid has already added its row when it runs.
+        ''' </summary>
+        Protected Overrides Sub OnDataBindingComplete(ByVal e As DataGridViewBindingCompleteEventArgs)
+            Dim manager As CurrencyManager = Nothing
+            If Not Me.DataSource Is Nothing AndAlso Not Me.BindingContext Is Nothing Then
+                manager = TryCast(Me.BindingContext(Me.DataSource, Me.DataMember), CurrencyManager)
+            End If
+            If Not _listManager Is Nothing Then
+                RemoveHandler _listManager.ListChanged, AddressOf OnBoundListChanged
+            End If
+            _listManager = manager
+            If Not _listManager Is Nothing Then
+                AddHandler _listManager.ListChanged, AddressOf OnBoundListChanged
+            End If
+            MyBase.OnDataBindingComplete(e)
+        End Sub
+
+        ''' <summary>
+        ''' Makes a single item appended to the bound list the current row. Rows added while the
+        ''' grid binds or rebuilds after a reset come with no ItemAdded and are left alone.
+        ''' </summary>
+        Private Sub OnBoundListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
+            If e.ListChangedType <> System.ComponentModel.ListChangedType.ItemAdded OrElse Me.DataSource Is Nothing Then
+                Return
+            End If
+            Dim lastRow As Integer = Me.RowCount - 1
+            If Me.AllowUserToAddRows Then
+                lastRow -= 1
+            End If
+            If e.NewIndex <> lastRow OrElse lastRow < 0 Then
+                Return
+            End If
+            ' Mono's Columns.GetFirstColumn(Visible) finds nothing, so the columns are searched here.
+            Dim column As DataGridViewColumn = Nothing
+            For Each aColumn As DataGridViewColumn In Me.Columns
+                If aColumn.Visible AndAlso (column Is Nothing OrElse aColumn.DisplayIndex < column.DisplayIndex) Then
+                    column = aColumn
+                End If
+            Next
+            If Not column Is Nothing AndAlso _
+               (Me.CurrentCell Is Nothing OrElse Me.CurrentCell.RowIndex <> lastRow) Then
+                Me.CurrentCell = Me.Rows(lastRow).Cells(column.Index)
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Mono's CurrencyManager keeps its old position when its list is reset (for example a detail
+        ''' list after its master moved), and the grid then throws moving to that row once it has
+        ''' added the new rows. The grid clears its rows first, so here a position past the end of
+        ''' the new list is brought back to its last item, as .NET does on a reset.
+        ''' </summary>
+        Protected Overrides Sub OnRowsRemoved(ByVal e As DataGridViewRowsRemovedEventArgs)
+            If Not Me.DataSource Is Nothing AndAlso Not Me.BindingContext Is Nothing AndAlso Not ListPositionField Is Nothing Then
+                Dim manager As CurrencyManager = TryCast(Me.BindingContext(Me.DataSource, Me.DataMember), CurrencyManager)
+                If Not manager Is Nothing AndAlso manager.Position >= manager.Count Then
+                    ListPositionField.SetValue(manager, manager.Count - 1)
+                End If
+            End If
+            MyBase.OnRowsRemoved(e)
+        End Sub
+
+        ''' <summary>
+        ''' CurrencyManager's protected position field (named listposition on .NET and Mono).
+        ''' </summary>
+        Private Shared ReadOnly ListPositionField As System.Reflection.FieldInfo = _
+            GetType(CurrencyManager).GetField("listposition", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso Not _listManager Is Nothing Then
+                RemoveHandler _listManager.ListChanged, AddressOf OnBoundListChanged
+                _listManager = Nothing
+            End If
+            MyBase.Dispose(disposing)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,20 @@
+Namespace Global.TALMEBEX.Infrastructure.Interface
+
+    ''' <summary>
+    ''' Event arguments that carry one value, used by the event broker's topics.
+    ''' </summary>
+    Public Class EventArgs(Of T)
+        Inherits System.EventArgs
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal data As T)
+            Me.Data = data
+        End Sub
+
+        Public Property Data() As T
+
+    End Class
+
+End Namespace
