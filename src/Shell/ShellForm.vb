@@ -21,7 +21,7 @@ Public Class ShellForm
 
     Public Sub New()
         Text = "TALMEBEX Food Rules"
-        Size = New Size(1030, 720)
+        Size = New Size(1250, 780)
         tvwNavigation.Nodes.Add("nodeFoodRule", "Food Rule")
         tvwNavigation.Nodes.Add("nodeRuleParticipantProfiles", "Rule Participant Profiles")
         Dim menu As New MenuStrip

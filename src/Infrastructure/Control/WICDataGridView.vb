@@ -78,6 +78,24 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         End Sub
 
         ''' <summary>
+        ''' Shows a combo column's value as the display text of its item (Mono's combo cell shows the
+        ''' raw value).
+        ''' </summary>
+        Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
+            Dim column As DataGridViewComboBoxColumn = If(e.ColumnIndex < 0, Nothing, TryCast(Me.Columns(e.ColumnIndex), DataGridViewComboBoxColumn))
+            If Not column Is Nothing AndAlso TypeOf column.DataSource Is IList AndAlso column.ValueMember <> "" AndAlso Not e.Value Is Nothing Then
+                For Each item As Object In DirectCast(column.DataSource, IList)
+                    If Object.Equals(CallByName(item, column.ValueMember, CallType.Get), e.Value) Then
+                        e.Value = CallByName(item, column.DisplayMember, CallType.Get)
+                        e.FormattingApplied = True
+                        Exit For
+                    End If
+                Next
+            End If
+            MyBase.OnCellFormatting(e)
+        End Sub
+
+        ''' <summary>
         ''' Listens to the bound list once the grid has bound to it. The handler is (re)added after
         ''' the grid's own, so the grid has already added its row when it runs.
         ''' </summary>
