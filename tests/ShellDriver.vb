@@ -57,6 +57,15 @@ Public Class ShellDriver
         End Get
     End Property
 
+    ''' <summary>
+    ''' The dataset that the screens share through the module's WorkItem state.
+    ''' </summary>
+    Public ReadOnly Property Dataset() As TALMEBEX.FoodRules.Interface.BusinessEntities.cFoodRulesDatasetEntity
+        Get
+            Return DirectCast(Shell.ModuleWorkItem.State("FoodRulesDatasetEntity"), TALMEBEX.FoodRules.Interface.BusinessEntities.cFoodRulesDatasetEntity)
+        End Get
+    End Property
+
     Public ReadOnly Property Messages() As String()
         Get
             Return Shell.lstMessages.Items.Cast(Of String)().ToArray()

@@ -293,8 +293,17 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
                position >= 0 AndAlso position < cboNavigator.Items.Count AndAlso cboNavigator.SelectedIndex <> position Then
                 cboNavigator.SelectedIndex = position
             End If
+            ' .NET reports a change of the current record as CurrentItemChanged; Mono's binding
+            ' source does so only inside an IEditableObject edit, so it is raised here under Mono.
+            If e.ListChangedType = System.ComponentModel.ListChangedType.ItemChanged AndAlso e.NewIndex = position AndAlso _
+               Not Type.GetType("Mono.Runtime") Is Nothing Then
+                OnCurrentItemChangedMethod.Invoke(_bindingSource, New Object() {System.EventArgs.Empty})
+            End If
             RefreshButtons()
         End Sub
+
+        Private Shared ReadOnly OnCurrentItemChangedMethod As System.Reflection.MethodInfo = _
+            GetType(BindingSource).GetMethod("OnCurrentItemChanged", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
 
         ''' <summary>
         ''' Moves focus to the form's focus sink while the position is still on the current record,

@@ -15,7 +15,7 @@ Namespace Global.TALMEBEX.FoodRules.Interface.BusinessEntities
 
         Public Event PropertyChanged As PropertyChangedEventHandler Implements INotifyPropertyChanged.PropertyChanged
 
-        Private _name As String
+        Private _name As String = String.Empty
         Private _maxConstraintNr As Decimal
         Private _partial1ConstraintNr As Decimal
         Private _partial2ConstraintNr As Decimal
