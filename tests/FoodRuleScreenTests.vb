@@ -59,7 +59,9 @@ Public Class FoodRuleScreenTests
             view.baseNavigatorUserControl.btnEdit.PerformClick()
             ShellDriver.Pump()
             Assert.False(view.txtRuleName.ReadOnly)
-            driver.Type(view.txtRuleName, "Infant Fully Breastfed")
+            driver.Type(view.txtRuleName, "infant fully breastfed")
+            Assert.DoesNotContain("The Food Rule name must be unique.", driver.Messages)
+            driver.Type(view.txtRuleName, "Infant Fully Breastfed ")
             Assert.Contains("The Food Rule name must be unique.", driver.Messages)
             Assert.False(view.baseNavigatorUserControl.EnableNavigation)
         End Using

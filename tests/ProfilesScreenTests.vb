@@ -52,6 +52,11 @@ Public Class ProfilesScreenTests
             Assert.DoesNotContain("Child", Labels(assigned))
             Assert.Equal(2, rule.cFoodRulePartProfileList.Count)
             Assert.Single(rule.cFoodRulePartProfileDeletedList)
+            assigned.ClearSelected()
+            assigned.SelectedIndex = Labels(assigned).ToList().IndexOf("Infant - BF Fully Breastfed")
+            view.selPartProfiles.btnRemove.PerformClick()
+            Assert.False(rule.cFoodRulePartProfileList.Any(Function(x) x.isNew))
+            Assert.Single(rule.cFoodRulePartProfileDeletedList)
         End Using
     End Sub
 
