@@ -80,6 +80,15 @@ Public Class FoodRuleScreenTests
             Assert.Equal({"", "Cereal / Hot Cereal", "Cheese / Cheddar", "Juice / Frozen Concentrate", "Milk / Whole Milk"},
                          offered.Items.Cast(Of cProductCategory).Select(Function(x) x.DisplayName).ToArray())
             Dim added As cFoodRuleProd = view.CurrentFoodRuleProd
+            offered.SelectedIndex = 4
+            view.grdFoods.CurrentCell = view.grdFoods(1, 4)
+            view.grdFoods.BeginEdit(True)
+            view.grdFoods.EditingControl.Text = "2"
+            Assert.True(view.grdFoods.EndEdit())
+            Assert.Equal(New Guid("00000000-0000-0000-0000-00000000b001"), added.Prod_ID)
+            Assert.Equal("Milk / Whole Milk", view.grdFoods(0, 4).FormattedValue)
+            Assert.Equal(2D, added.NutritionalEqNr)
+            Assert.Empty(driver.Messages)
             Dim texts As List(Of String) = ShellDriver.Answering(Sub() view.btnRemoveRow.PerformClick(), DialogResult.Yes)
             Assert.Equal({"Are you sure you want to delete this Product?"}, texts)
             Assert.DoesNotContain(added, rule.cFoodRuleProdList)
@@ -168,13 +177,19 @@ Public Class FoodRuleScreenTests
         ShellDriver.UseFreshData(Sub(data)
                                      Dim access = data.Permissions.Single(Function(x) x.ViewName = "Food Rule")
                                      access.CanAdd = False
-                                     access.CanEdit = False
+                                     access.CanDelete = False
                                  End Sub)
         Using driver As New ShellDriver(False)
             Dim navigator = driver.FoodRules.baseNavigatorUserControl
-            Assert.False(navigator.btnAdd.Enabled)
-            Assert.False(navigator.btnEdit.Enabled)
-            Assert.True(navigator.btnDelete.Enabled)
+            Assert.Equal({False, True, False}, {navigator.btnAdd.Enabled, navigator.btnEdit.Enabled, navigator.btnDelete.Enabled})
+            navigator.btnEdit.PerformClick()
+            Assert.False(driver.FoodRules.btnCopy.Enabled)
+            Assert.False(driver.FoodRules.grdFoods.ReadOnly)
+        End Using
+        ShellDriver.UseFreshData(Sub(data) data.Permissions.Single(Function(x) x.ViewName = "Food Rule").CanEdit = False)
+        Using driver As New ShellDriver(False)
+            Dim navigator = driver.FoodRules.baseNavigatorUserControl
+            Assert.Equal({True, False, True}, {navigator.btnAdd.Enabled, navigator.btnEdit.Enabled, navigator.btnDelete.Enabled})
             Assert.True(driver.FoodRules.grdFoods.ReadOnly)
         End Using
     End Sub

@@ -78,22 +78,39 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         End Sub
 
         ''' <summary>
-        ''' Shows a combo column's value as the display text of its item (Mono's combo cell shows the
-        ''' raw value).
+        ''' Gives combo columns a cell that shows a value as its item's display text and takes a
+        ''' chosen text back as that item's value (Mono's combo cell takes the text for the value).
         ''' </summary>
-        Protected Overrides Sub OnCellFormatting(ByVal e As DataGridViewCellFormattingEventArgs)
-            Dim column As DataGridViewComboBoxColumn = If(e.ColumnIndex < 0, Nothing, TryCast(Me.Columns(e.ColumnIndex), DataGridViewComboBoxColumn))
-            If Not column Is Nothing AndAlso TypeOf column.DataSource Is IList AndAlso column.ValueMember <> "" AndAlso Not e.Value Is Nothing Then
-                For Each item As Object In DirectCast(column.DataSource, IList)
-                    If Object.Equals(CallByName(item, column.ValueMember, CallType.Get), e.Value) Then
-                        e.Value = CallByName(item, column.DisplayMember, CallType.Get)
-                        e.FormattingApplied = True
-                        Exit For
-                    End If
-                Next
+        Protected Overrides Sub OnColumnAdded(ByVal e As DataGridViewColumnEventArgs)
+            Dim column As DataGridViewComboBoxColumn = TryCast(e.Column, DataGridViewComboBoxColumn)
+            If Not column Is Nothing AndAlso Not TypeOf column.CellTemplate Is ItemValueComboBoxCell Then
+                Dim dropDownWidth As Integer = column.DropDownWidth
+                column.CellTemplate = New ItemValueComboBoxCell()
+                column.DropDownWidth = dropDownWidth
             End If
-            MyBase.OnCellFormatting(e)
+            MyBase.OnColumnAdded(e)
         End Sub
+
+        Private Class ItemValueComboBoxCell
+            Inherits DataGridViewComboBoxCell
+
+            Protected Overrides Function GetFormattedValue(ByVal value As Object, ByVal rowIndex As Integer, ByRef cellStyle As DataGridViewCellStyle, ByVal valueTypeConverter As System.ComponentModel.TypeConverter, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal context As DataGridViewDataErrorContexts) As Object
+                Dim item As Object = FindItem(ValueMember, value)
+                If Not item Is Nothing Then Return CallByName(item, DisplayMember, CallType.Get)
+                Return MyBase.GetFormattedValue(value, rowIndex, cellStyle, valueTypeConverter, formattedValueTypeConverter, context)
+            End Function
+
+            Public Overrides Function ParseFormattedValue(ByVal formattedValue As Object, ByVal cellStyle As DataGridViewCellStyle, ByVal formattedValueTypeConverter As System.ComponentModel.TypeConverter, ByVal valueTypeConverter As System.ComponentModel.TypeConverter) As Object
+                Dim item As Object = FindItem(DisplayMember, formattedValue)
+                If Not item Is Nothing Then Return CallByName(item, ValueMember, CallType.Get)
+                Return MyBase.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter)
+            End Function
+
+            Private Function FindItem(ByVal member As String, ByVal value As Object) As Object
+                If Not TypeOf DataSource Is IList OrElse String.IsNullOrEmpty(member) OrElse value Is Nothing Then Return Nothing
+                Return DirectCast(DataSource, IList).Cast(Of Object).FirstOrDefault(Function(x) Object.Equals(CallByName(x, member, CallType.Get), value))
+            End Function
+        End Class
 
         ''' <summary>
         ''' Listens to the bound list once the grid has bound to it. The handler is (re)added after
