@@ -62,84 +62,41 @@ Namespace Global.TALMEBEX.FoodManagementProxyService.Services
 
             For Each sent As FoodRuleRow In data.FoodRules
                 Dim stored As FoodRuleRow = store.FoodRules.FirstOrDefault(Function(r) r.ID = sent.ID)
-                Dim changed As Boolean = False
-
                 Select Case sent.State
-                    Case DataRowState.Added
-                        If stored IsNot Nothing Then
-                            Throw New InvalidOperationException("Food rule " & sent.ID.ToString() & " already exists.")
-                        End If
-                        stored = New FoodRuleRow With {.ID = If(sent.ID = Guid.Empty, Guid.NewGuid(), sent.ID)}
-                        CopyRuleFields(sent, stored)
-                        For Each food As FoodRuleProdRow In sent.Prods.Where(Function(p) p.State <> DataRowState.Deleted)
-                            InsertFood(stored, food)
-                        Next
-                        For Each link As FoodRulePartProfileRow In sent.PartProfiles.Where(Function(l) l.State <> DataRowState.Deleted)
-                            InsertLink(stored, link)
-                        Next
-                        store.FoodRules.Add(stored)
-                        Stamp(stored, sent)
-                        Continue For
-
                     Case DataRowState.Deleted
-                        store.FoodRules.RemoveAll(Function(r) r.ID = sent.ID)
+                        store.FoodRules.Remove(stored)
                         Continue For
-
-                    Case DataRowState.Modified
-                        RequireStored(stored, sent.ID)
+                    Case DataRowState.Added
+                        stored = New FoodRuleRow With {.ID = sent.ID}
+                        store.FoodRules.Add(stored)
                         CopyRuleFields(sent, stored)
-                        changed = True
+                    Case DataRowState.Modified
+                        CopyRuleFields(sent, stored)
                 End Select
 
-                ' Unchanged or modified rule: apply its changed child rows.
-                For Each food As FoodRuleProdRow In sent.Prods
-                    Select Case food.State
-                        Case DataRowState.Added
-                            RequireStored(stored, sent.ID)
-                            InsertFood(stored, food)
-                            changed = True
-                        Case DataRowState.Modified
-                            RequireStored(stored, sent.ID)
-                            Dim storedFood As FoodRuleProdRow = stored.Prods.FirstOrDefault(Function(p) p.ID = food.ID)
-                            If storedFood Is Nothing Then
-                                Throw New InvalidOperationException("Food item " & food.ID.ToString() & " of food rule " & sent.ID.ToString() & " is not stored.")
-                            End If
-                            storedFood.ProdID = food.ProdID
-                            storedFood.NutritionalEqNr = food.NutritionalEqNr
-                            changed = True
-                        Case DataRowState.Deleted
-                            RequireStored(stored, sent.ID)
-                            stored.Prods.RemoveAll(Function(p) p.ID = food.ID)
-                            changed = True
-                    End Select
+                ' The rule's changed foods and profile links.
+                For Each food As FoodRuleProdRow In sent.Prods.Where(Function(p) p.State <> DataRowState.Unchanged)
+                    stored.Prods.RemoveAll(Function(p) p.ID = food.ID)
+                    If food.State <> DataRowState.Deleted Then
+                        stored.Prods.Add(New FoodRuleProdRow With {.ID = food.ID, .FoodRuleID = stored.ID, .ProdID = food.ProdID, .NutritionalEqNr = food.NutritionalEqNr})
+                    End If
                 Next
-                For Each link As FoodRulePartProfileRow In sent.PartProfiles
-                    Select Case link.State
-                        Case DataRowState.Added
-                            RequireStored(stored, sent.ID)
-                            InsertLink(stored, link)
-                            changed = True
-                        Case DataRowState.Modified
-                            changed = True
-                        Case DataRowState.Deleted
-                            RequireStored(stored, sent.ID)
-                            stored.PartProfiles.RemoveAll(Function(l) l.PProID = link.PProID)
-                            changed = True
-                    End Select
+                For Each link As FoodRulePartProfileRow In sent.PartProfiles.Where(Function(l) l.State <> DataRowState.Unchanged)
+                    stored.PartProfiles.RemoveAll(Function(l) l.PProID = link.PProID)
+                    If link.State <> DataRowState.Deleted Then
+                        stored.PartProfiles.Add(New FoodRulePartProfileRow With {.FoodRuleID = stored.ID, .PProID = link.PProID})
+                    End If
                 Next
 
-                If changed Then Stamp(stored, sent)
+                If sent.State <> DataRowState.Unchanged OrElse sent.Prods.Any(Function(p) p.State <> DataRowState.Unchanged) OrElse sent.PartProfiles.Any(Function(l) l.State <> DataRowState.Unchanged) Then
+                    stored.LatestModifyDate = Now
+                    stored.LatestModifyStfpID = sent.LatestModifyStfpID
+                End If
             Next
 
             FoodManagementData.Save(store)
             Return GetFoodRules()
         End Function
-
-        Private Shared Sub RequireStored(ByVal stored As FoodRuleRow, ByVal ruleID As Guid)
-            If stored Is Nothing Then
-                Throw New InvalidOperationException("Food rule " & ruleID.ToString() & " is not stored.")
-            End If
-        End Sub
 
         Private Shared Sub CopyRuleFields(ByVal source As FoodRuleRow, ByVal target As FoodRuleRow)
             target.Name = source.Name
@@ -148,31 +105,6 @@ Namespace Global.TALMEBEX.FoodManagementProxyService.Services
             target.Partial2ConstraintNr = source.Partial2ConstraintNr
             target.EffectiveDt = source.EffectiveDt
             target.EndDt = source.EndDt
-        End Sub
-
-        ''' <summary>
-        ''' Adds a copy of the food row to the rule; its ID must be new.
-        ''' </summary>
-        Private Shared Sub InsertFood(ByVal rule As FoodRuleRow, ByVal food As FoodRuleProdRow)
-            Dim id As Guid = If(food.ID = Guid.Empty, Guid.NewGuid(), food.ID)
-            If rule.Prods.Any(Function(p) p.ID = id) Then
-                Throw New InvalidOperationException("Food item " & id.ToString() & " already exists.")
-            End If
-            rule.Prods.Add(New FoodRuleProdRow With {.ID = id, .FoodRuleID = rule.ID, .ProdID = food.ProdID, .NutritionalEqNr = food.NutritionalEqNr})
-        End Sub
-
-        ''' <summary>
-        ''' Links the profile to the rule unless it is linked already.
-        ''' </summary>
-        Private Shared Sub InsertLink(ByVal rule As FoodRuleRow, ByVal link As FoodRulePartProfileRow)
-            If Not rule.PartProfiles.Any(Function(l) l.PProID = link.PProID) Then
-                rule.PartProfiles.Add(New FoodRulePartProfileRow With {.FoodRuleID = rule.ID, .PProID = link.PProID})
-            End If
-        End Sub
-
-        Private Shared Sub Stamp(ByVal stored As FoodRuleRow, ByVal sent As FoodRuleRow)
-            stored.LatestModifyDate = Now
-            stored.LatestModifyStfpID = sent.LatestModifyStfpID
         End Sub
 
     End Class
