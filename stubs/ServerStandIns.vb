@@ -31,21 +31,12 @@ Namespace Global.TALMEBEX.FoodManagementProxyService.Services
 
         ''' <summary>
         ''' All stored rules (with foods and profile links), one category per product, and all
-        ''' profiles; every row Unchanged.
+        ''' profiles; every row Unchanged, as read.
         ''' </summary>
         Public Function GetFoodRules() As FoodRulesDatasetEntity Implements IFoodManagementProxyService.GetFoodRules
             Dim store As FoodManagementData = FoodManagementData.Load()
             Dim result As New FoodRulesDatasetEntity
-            For Each rule As FoodRuleRow In store.FoodRules
-                rule.State = DataRowState.Unchanged
-                For Each food As FoodRuleProdRow In rule.Prods
-                    food.State = DataRowState.Unchanged
-                Next
-                For Each link As FoodRulePartProfileRow In rule.PartProfiles
-                    link.State = DataRowState.Unchanged
-                Next
-                result.FoodRules.Add(rule)
-            Next
+            result.FoodRules.AddRange(store.FoodRules)
             For Each product As ProductRow In store.Products
                 result.ProductCategories.Add(New ProductCategoryRow With {.ID = product.ID, .Name = product.Name})
             Next
