@@ -20,7 +20,11 @@ Namespace EntityTranslators
         Protected Overrides Function BusinessToService(ByVal service As IEntityTranslatorService, ByVal value As cFoodRulesDatasetEntity) As FoodRulesDatasetEntity
             Dim result As New FoodRulesDatasetEntity With {.SessionID = _sessionId}
             result.FoodRules.AddRange(value.cFoodRuleList.Select(Function(x) service.Translate(Of FoodRuleRow)(x)))
-            result.FoodRules.AddRange(Deleted(value.cFoodRuleDeletedList.Select(Function(x) service.Translate(Of FoodRuleRow)(x))))
+            For Each rule As cFoodRule In value.cFoodRuleDeletedList
+                Dim deleted As FoodRuleRow = service.Translate(Of FoodRuleRow)(rule)
+                deleted.State = DataRowState.Deleted
+                result.FoodRules.Add(deleted)
+            Next
             result.ProductCategories.AddRange(value.cProductCategoryList.Select(Function(x) service.Translate(Of ProductCategoryRow)(x)))
             result.ParticipantProfiles.AddRange(value.cParticipantProfileList.Select(Function(x) service.Translate(Of ParticipantProfileRow)(x)))
             Return result
@@ -32,13 +36,6 @@ Namespace EntityTranslators
             result.cProductCategoryList.AddRange(value.ProductCategories.Select(Function(x) service.Translate(Of cProductCategory)(x)))
             result.cParticipantProfileList.AddRange(value.ParticipantProfiles.Select(Function(x) service.Translate(Of cParticipantProfile)(x)))
             Return result
-        End Function
-
-        Private Shared Function Deleted(ByVal rows As IEnumerable(Of FoodRuleRow)) As IEnumerable(Of FoodRuleRow)
-            Return rows.Select(Function(x)
-                                   x.State = DataRowState.Deleted
-                                   Return x
-                               End Function)
         End Function
 
     End Class
