@@ -177,7 +177,8 @@ Public Class FoodRuleViewPresenter
             If Not View.CurrentFoodRule Is Nothing Then
                 EffectiveDate = View.CurrentFoodRule.EffectiveDtDate
             Else
-                EffectiveDate = Nothing
+                ' With no rule selected (an empty list), the statuses are those of today.
+                EffectiveDate = Date.Today
             End If
 
             ' Each status is written onto the shared category objects in Data, so the status

@@ -53,6 +53,27 @@ Public Class FoodRuleScreenTests
         End Using
     End Sub
 
+    <Fact()> Public Sub WithNoCurrentRulesOpensEmptyAndAddsTheFirstRuleWithItsFoods()
+        ShellDriver.UseFreshData(Sub(data) data.FoodRules.RemoveAll(Function(x) x.EndDt >= Date.Today))
+        Using driver As New ShellDriver(False)
+            Dim view As FoodRuleView = driver.FoodRules
+            Assert.Empty(RuleNames(view))
+            view.baseNavigatorUserControl.btnAdd.PerformClick()
+            driver.Type(view.txtRuleName, "Woman Standard")
+            driver.Type(view.txtMaxFullMonthlyAllowance, "5")
+            view.btnAddRow.PerformClick()
+            DirectCast(view.grdFoods.EditingControl, ComboBox).SelectedIndex = 1
+            view.grdFoods.CurrentCell = view.grdFoods(1, 0)
+            view.grdFoods.BeginEdit(True)
+            view.grdFoods.EditingControl.Text = "2"
+            Assert.True(view.grdFoods.EndEdit())
+            driver.Save()
+            Dim saved = TALMEBEX.StandIns.FoodManagementData.Load().FoodRules.Single(Function(x) x.Name = "Woman Standard").Prods.Single()
+            Assert.Equal(New Guid("00000000-0000-0000-0000-00000000b003"), saved.ProdID)
+            Assert.Equal(2D, saved.NutritionalEqNr)
+        End Using
+    End Sub
+
     <Fact()> Public Sub EditFlagsNameThatAnotherRuleHas()
         Using driver As New ShellDriver()
             Dim view As FoodRuleView = driver.FoodRules

@@ -136,6 +136,12 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' grid binds or rebuilds after a reset come with no ItemAdded and are left alone.
         ''' </summary>
         Private Sub OnBoundListChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ListChangedEventArgs)
+            ' Mono types a detail list of an empty master by the list property itself, so the grid
+            ' binds none of its columns; once a reset brings the real list, it is bound anew.
+            If e.ListChangedType = System.ComponentModel.ListChangedType.Reset AndAlso Not Type.GetType("Mono.Runtime") Is Nothing AndAlso _
+               Me.Columns.Cast(Of DataGridViewColumn).Any(Function(c) c.DataPropertyName <> "" AndAlso Not c.IsDataBound) Then
+                ReBindMethod.Invoke(Me, Nothing)
+            End If
             If e.ListChangedType <> System.ComponentModel.ListChangedType.ItemAdded OrElse Me.DataSource Is Nothing Then
                 Return
             End If
@@ -180,6 +186,9 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' </summary>
         Private Shared ReadOnly ListPositionField As System.Reflection.FieldInfo = _
             GetType(CurrencyManager).GetField("listposition", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
+
+        Private Shared ReadOnly ReBindMethod As System.Reflection.MethodInfo = _
+            GetType(DataGridView).GetMethod("ReBind", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If disposing AndAlso Not _listManager Is Nothing Then

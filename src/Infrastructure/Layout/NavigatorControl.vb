@@ -304,6 +304,8 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
 
         Private Shared ReadOnly OnCurrentItemChangedMethod As System.Reflection.MethodInfo = _
             GetType(BindingSource).GetMethod("OnCurrentItemChanged", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
+        Private Shared ReadOnly OnCurrentChangedMethod As System.Reflection.MethodInfo = _
+            GetType(CurrencyManager).GetMethod("OnCurrentChanged", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
 
         ''' <summary>
         ''' Moves focus to the form's focus sink while the position is still on the current record,
@@ -340,6 +342,11 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
             Dim index As Integer = _bindingSource.IndexOf(item)
             If index >= 0 Then
                 _bindingSource.Position = index
+            End If
+            ' Mono's currency manager reports no current change when the first record arrives in
+            ' an empty list, so a child binding source would keep its empty placeholder list.
+            If _bindingSource.Count = 1 AndAlso Not Type.GetType("Mono.Runtime") Is Nothing Then
+                OnCurrentChangedMethod.Invoke(_bindingSource.CurrencyManager, New Object() {System.EventArgs.Empty})
             End If
 
             If Not form Is Nothing Then
