@@ -268,8 +268,8 @@ Public Class FoodRuleView
     ''' <remarks></remarks>
     Private Sub bsFoodRule_AddingNew(ByVal sender As Object, ByVal e As System.ComponentModel.AddingNewEventArgs) Handles bsFoodRule.AddingNew
 
-        ' The new rule is added to the presenter's list and made current, so CurrentFoodRule below
-        ' returns it.
+        ' The new rule is added to the presenter's list; the binding source holds it only after
+        ' this event, so its GUID is taken from the rule itself below.
         e.NewObject = _presenter.CreateFoodRule
 
         Dim foodRule As cFoodRule = DirectCast(e.NewObject, cFoodRule)
@@ -280,8 +280,8 @@ Public Class FoodRuleView
 
         'Needs to track GUID as the record may be placed somewhee in the list beyond the visible region so UI can't be found
         'Guid is stored because it is the one item that will stay the same throughout the persistance process.
-        If Not Me.CurrentFoodRule Is Nothing Then
-            _presenter.FoodRuleGuid = Me.CurrentFoodRule.ID
+        If Not foodRule Is Nothing Then
+            _presenter.FoodRuleGuid = foodRule.ID
         End If
 
         'Places focus in the rule name text
@@ -412,9 +412,9 @@ Public Class FoodRuleView
                 ' The editor lists only active subcategories, while the column's source holds all
                 ' of them, so rows with an inactive subcategory still display.
                 aComboBox.DataSource = _presenter.ActiveSortedSubCategories
-                ' An inactive current value is swapped for the first active entry, which is what
-                ' gets committed if the edit is kept.
-                If subCategory.Status = "A" Then
+                ' An inactive or missing current value is swapped for the first active entry, which
+                ' is what gets committed if the edit is kept.
+                If Not subCategory Is Nothing AndAlso subCategory.Status = "A" Then
                     aComboBox.SelectedItem = subCategory
                 Else
                     aComboBox.SelectedIndex = 0

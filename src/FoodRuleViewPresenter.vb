@@ -599,6 +599,7 @@ Public Class FoodRuleViewPresenter
     End Sub
 
     Public Sub ClearMessages()
+        _strErrorMsgRule.Length = 0
         _errorsRule.Clear()
         RaiseEvent SendMessages(Me, New EventArgs(Of ClientList(Of cErrorMessage))(_errorsRule))
     End Sub
