@@ -369,11 +369,14 @@ Public Class FoodRuleViewPresenter
                 ' The translators must be registered before both translations and removed
                 ' after them, since both directions depend on them.
                 Dim translators As List(Of IEntityTranslator) = RegisterTranslators()
-                Dim rtnData As FoodRulesDatasetEntity = _service.SaveFoodRules(_translator.Translate(Of FoodRulesDatasetEntity)(_entity))
-                ' The service's returned dataset replaces the local one, so any reference
-                ' still held to the old entity is stale after a save.
-                _entity = _translator.Translate(Of cFoodRulesDatasetEntity)(rtnData)
-                RemoveTranslators(translators)
+                Try
+                    Dim rtnData As FoodRulesDatasetEntity = _service.SaveFoodRules(_translator.Translate(Of FoodRulesDatasetEntity)(_entity))
+                    ' The service's returned dataset replaces the local one, so any reference
+                    ' still held to the old entity is stale after a save.
+                    _entity = _translator.Translate(Of cFoodRulesDatasetEntity)(rtnData)
+                Finally
+                    RemoveTranslators(translators)
+                End Try
 
                 WorkItem.State.Item("FoodRulesDatasetEntity") = _entity
 

@@ -448,9 +448,12 @@ Public Class RuleParticipantProfilesPresenter
                     Dim savedEntity As TALMEBEX.Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity
                     'handle the translation here and pass it to the service
                     Dim translators As List(Of Infrastructure.Interface.Services.IEntityTranslator) = RegisterTranslators()
-                    savedEntity = _service.SaveFoodRules(_translator.Translate(Of TALMEBEX.Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity)(_entity))
-                    _entity = _translator.Translate(Of cFoodRulesDatasetEntity)(savedEntity)
-                    RemoveTranslators(translators)
+                    Try
+                        savedEntity = _service.SaveFoodRules(_translator.Translate(Of TALMEBEX.Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity)(_entity))
+                        _entity = _translator.Translate(Of cFoodRulesDatasetEntity)(savedEntity)
+                    Finally
+                        RemoveTranslators(translators)
+                    End Try
 
                     ' Runs only after the service returned the saved dataset.
                     _cache.UpdateFoodRule()
