@@ -280,9 +280,7 @@ Public Class FoodRuleView
 
         'Needs to track GUID as the record may be placed somewhee in the list beyond the visible region so UI can't be found
         'Guid is stored because it is the one item that will stay the same throughout the persistance process.
-        If Not foodRule Is Nothing Then
-            _presenter.FoodRuleGuid = foodRule.ID
-        End If
+        _presenter.FoodRuleGuid = foodRule.ID
 
         'Places focus in the rule name text
         txtRuleName.Focus()

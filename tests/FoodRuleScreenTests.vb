@@ -62,11 +62,7 @@ Public Class FoodRuleScreenTests
             driver.Type(view.txtRuleName, "Woman Standard")
             driver.Type(view.txtMaxFullMonthlyAllowance, "5")
             view.btnAddRow.PerformClick()
-            DirectCast(view.grdFoods.EditingControl, ComboBox).SelectedIndex = 1
-            view.grdFoods.CurrentCell = view.grdFoods(1, 0)
-            view.grdFoods.BeginEdit(True)
-            view.grdFoods.EditingControl.Text = "2"
-            Assert.True(view.grdFoods.EndEdit())
+            ShellDriver.EnterFood(view, 1, "2")
             driver.Save()
             Dim saved = TALMEBEX.StandIns.FoodManagementData.Load().FoodRules.Single(Function(x) x.Name = "Woman Standard").Prods.Single()
             Assert.Equal(New Guid("00000000-0000-0000-0000-00000000b003"), saved.ProdID)
@@ -101,11 +97,7 @@ Public Class FoodRuleScreenTests
             Assert.Equal({"", "Cereal / Hot Cereal", "Cheese / Cheddar", "Juice / Frozen Concentrate", "Milk / Whole Milk"},
                          offered.Items.Cast(Of cProductCategory).Select(Function(x) x.DisplayName).ToArray())
             Dim added As cFoodRuleProd = view.CurrentFoodRuleProd
-            offered.SelectedIndex = 4
-            view.grdFoods.CurrentCell = view.grdFoods(1, 4)
-            view.grdFoods.BeginEdit(True)
-            view.grdFoods.EditingControl.Text = "2"
-            Assert.True(view.grdFoods.EndEdit())
+            ShellDriver.EnterFood(view, 4, "2")
             Assert.Equal(New Guid("00000000-0000-0000-0000-00000000b001"), added.Prod_ID)
             Assert.Equal("Milk / Whole Milk", view.grdFoods(0, 4).FormattedValue)
             Assert.Equal(2D, added.NutritionalEqNr)

@@ -93,6 +93,19 @@ Public Class ShellDriver
     End Sub
 
     ''' <summary>
+    ''' Picks a subcategory in the editor open on the new food row, then types the coefficient
+    ''' into that row's second cell and commits it.
+    ''' </summary>
+    Public Shared Sub EnterFood(ByVal view As FoodRuleView, ByVal subcategoryIndex As Integer, ByVal coefficient As String)
+        Dim row As Integer = view.grdFoods.CurrentCell.RowIndex
+        DirectCast(view.grdFoods.EditingControl, ComboBox).SelectedIndex = subcategoryIndex
+        view.grdFoods.CurrentCell = view.grdFoods(1, row)
+        view.grdFoods.BeginEdit(True)
+        view.grdFoods.EditingControl.Text = coefficient
+        Assert.True(view.grdFoods.EndEdit())
+    End Sub
+
+    ''' <summary>
     ''' Runs the action, answering the message boxes it shows with the answers in turn, and
     ''' returns the boxes' texts.
     ''' </summary>
