@@ -48,11 +48,11 @@ Public Class FoodRuleView
 
     Friend ReadOnly Property CurrentFoodRule() As cFoodRule Implements IFoodRuleView.CurrentFoodRule
         Get
-            Dim aChargeCode As cFoodRule = Nothing
+            Dim foodRule As cFoodRule = Nothing
             If Not Me.bsFoodRule Is Nothing AndAlso Not Me.bsFoodRule.Current Is Nothing Then
-                aChargeCode = DirectCast(Me.bsFoodRule.Current, cFoodRule)
+                foodRule = DirectCast(Me.bsFoodRule.Current, cFoodRule)
             End If
-            Return aChargeCode
+            Return foodRule
         End Get
     End Property
 
@@ -363,7 +363,7 @@ Public Class FoodRuleView
     ''' <param name="sender">Ignored.</param>
     ''' <param name="e">Ignored.</param>
     ''' <remarks></remarks>
-    Private Sub grdfoods_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles grdFoods.RowsRemoved
+    Private Sub grdFoods_RowsRemoved(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewRowsRemovedEventArgs) Handles grdFoods.RowsRemoved
         If Not Me.bsProduct Is Nothing Then
             If Me.bsProduct.Count <= 0 Then
                 'This procedure is not affected by the flag because the delete state has allready been set,
@@ -627,7 +627,7 @@ Public Class FoodRuleView
                                                  GraphicsUnit.Point, CType(0, Byte))
         columnHeaderStyle.ForeColor = Color.WhiteSmoke
         columnHeaderStyle.WrapMode = DataGridViewTriState.[False]
-        Me.grdFoods.ColumnHeadersDefaultCellStyle = CType(columnHeaderStyle, System.Windows.Forms.DataGridViewCellStyle)
+        Me.grdFoods.ColumnHeadersDefaultCellStyle = columnHeaderStyle
 
         MakeReadOnly(True)
 
@@ -688,8 +688,8 @@ Public Class FoodRuleView
                                                               Join b In _presenter.AllProducts On frProd.Prod_ID Equals b.ID
                                                               Select b.Name).ToList
 
-                Dim expiredProducts2 As New ClientList(Of cFoodRuleProd)(expiredFoodRuleProds) 'Do this so Contains logic works
-                clonedFoodRule.cFoodRuleProdList.RemoveAll(Function(x) expiredProducts2.Contains(x))
+                Dim expiredProductList As New ClientList(Of cFoodRuleProd)(expiredFoodRuleProds) 'Do this so Contains logic works
+                clonedFoodRule.cFoodRuleProdList.RemoveAll(Function(x) expiredProductList.Contains(x))
                 _presenter.WarnExpiredFoods(expiredProductNames)
             End If
 
