@@ -13,7 +13,7 @@ Public Class RuleParticipantProfiles
     <CreateNew()> Public WriteOnly Property Presenter() As RuleParticipantProfilesPresenter
         Set(ByVal value As RuleParticipantProfilesPresenter)
             _presenter = value
-            _presenter.View = CType(Me, IRuleParticipantProfiles)
+            _presenter.View = Me
         End Set
     End Property
 
@@ -171,7 +171,7 @@ Public Class RuleParticipantProfiles
                     If FoodRulePartProfile.FDR_ID = Me.cboFoodRule.SelectedValue Then
                         If FoodRulePartProfile.PPro_ID = PartProfile.ID Then
 
-                            _presenter.removeModelRXPartProfiles(FoodRulePartProfile)
+                            _presenter.RemoveFoodRuleProfiles(FoodRulePartProfile)
 
                             Exit For
 

@@ -158,11 +158,11 @@ Public Class RuleParticipantProfilesPresenter
     ''' </summary>
     Friend ReadOnly Property ActiveParticipantProfiles() As ClientList(Of cParticipantProfile)
         Get
-            Dim retbFoodRuleProd As ClientList(Of cParticipantProfile) = ParticipantProfiles
+            Dim allProfiles As ClientList(Of cParticipantProfile) = ParticipantProfiles
             Dim result As New ClientList(Of cParticipantProfile)
             Dim searchkeys As New Hashtable
             searchkeys.Add("Status", "A")
-            retbFoodRuleProd.FindIntheList(searchkeys, result)
+            allProfiles.FindIntheList(searchkeys, result)
             result.SortList("DisplayName", System.ComponentModel.ListSortDirection.Ascending)
             Return result
         End Get
@@ -170,16 +170,16 @@ Public Class RuleParticipantProfilesPresenter
 
     ''' <summary>
     ''' Joins the rule's links to profiles by PPro_ID and keeps only active profiles. A link to a
-    ''' missing or inactive profile is skipped, and a profile linked twice appears twice. mrx must
-    ''' not be Nothing.
+    ''' missing or inactive profile is skipped, and a profile linked twice appears twice. foodRule
+    ''' must not be Nothing.
     ''' </summary>
-    Friend ReadOnly Property SelectedParticipantProfiles(ByVal mrx As cFoodRule) As ClientList(Of cParticipantProfile)
+    Friend ReadOnly Property SelectedParticipantProfiles(ByVal foodRule As cFoodRule) As ClientList(Of cParticipantProfile)
         Get
             Dim searchResult As New ClientList(Of cParticipantProfile)
-            For Each ModelRXFoodRuleParticipantProfile As cFoodRulePartProfile In mrx.cFoodRulePartProfileList
-                For Each PartcipantProfile As cParticipantProfile In ParticipantProfiles
-                    If (PartcipantProfile.ID = ModelRXFoodRuleParticipantProfile.PPro_ID AndAlso PartcipantProfile.Status = "A") Then
-                        searchResult.Add(PartcipantProfile)
+            For Each foodRulePartProfile As cFoodRulePartProfile In foodRule.cFoodRulePartProfileList
+                For Each participantProfile As cParticipantProfile In ParticipantProfiles
+                    If (participantProfile.ID = foodRulePartProfile.PPro_ID AndAlso participantProfile.Status = "A") Then
+                        searchResult.Add(participantProfile)
                     End If
                 Next
             Next
@@ -213,9 +213,9 @@ Public Class RuleParticipantProfilesPresenter
     ''' A link not yet saved is only dropped from the list. A saved one is also kept in
     ''' cFoodRulePartProfileDeletedList.
     ''' </summary>
-    Public Sub removeModelRXPartProfiles(ByVal foodRulePP As cFoodRulePartProfile)
+    Public Sub RemoveFoodRuleProfiles(ByVal foodRulePP As cFoodRulePartProfile)
         SelectedFoodRule.cFoodRulePartProfileList.Remove(foodRulePP)
-        'Add the ModelRx Part Profile to the Deleted List
+        'Add the Food Rule Part Profile to the Deleted List
         If Not foodRulePP.isNew Then
             SelectedFoodRule.cFoodRulePartProfileDeletedList.Add(foodRulePP)
         End If
@@ -525,7 +525,7 @@ Public Class RuleParticipantProfilesPresenter
         'Need to handle response data
         Dim stateEntity As Object = WorkItem.State("FoodRulesDatasetEntity")
         If stateEntity Is Nothing Then
-            'this is the case of the CASNUM and the view is called without state
+            'this is the case of the view being called without state
             Dim fdrDataEntity As TALMEBEX.Services.FoodManagement.BusinessObjects.FoodRulesDatasetEntity
             fdrDataEntity = _service.GetFoodRules()
             Dim translators As List(Of Infrastructure.Interface.Services.IEntityTranslator) = RegisterTranslators()
@@ -537,10 +537,10 @@ Public Class RuleParticipantProfilesPresenter
         End If
 
 
-        Dim manufacturerID As Object = WorkItem.State("ManufacturerID")
-        If manufacturerID IsNot Nothing Then
+        Dim foodRuleID As Object = WorkItem.State("ManufacturerID")
+        If foodRuleID IsNot Nothing Then
             ' Unboxes the value. A value of another type in this key throws InvalidCastException.
-            _currentFoodRuleGuid = CType(manufacturerID, Guid)
+            _currentFoodRuleGuid = CType(foodRuleID, Guid)
             WorkItem.State.Remove("ManufacturerID")
         End If
 
@@ -598,7 +598,6 @@ Public Class RuleParticipantProfilesPresenter
         Dim translatorService As Infrastructure.Interface.Services.IEntityTranslatorService = WorkItem.Services.Get(Of Infrastructure.Interface.Services.IEntityTranslatorService)(True)
         For Each translator As Infrastructure.Interface.Services.IEntityTranslator In translators
             translatorService.RemoveEntityTranslator(translator)
-            translator = Nothing
         Next
     End Sub
 #End Region
