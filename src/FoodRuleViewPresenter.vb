@@ -575,8 +575,8 @@ Public Class FoodRuleViewPresenter
         ' Clearing first lets the map be reloaded; Hashtable.Add throws if two categories
         ' share an ID.
         _foodItemHashtable.Clear()
-        For Each pr As cProductCategory In Data.cProductCategoryList
-            _foodItemHashtable.Add(pr.ID, pr.DisplayName)
+        For Each category As cProductCategory In Data.cProductCategoryList
+            _foodItemHashtable.Add(category.ID, category.DisplayName)
         Next
     End Sub
 
@@ -589,15 +589,15 @@ Public Class FoodRuleViewPresenter
             LoadFoodItemHashtable()
         End If
 
-        For Each fm As cFoodRule In _entity.cFoodRuleList
-            For Each w As cFoodRuleProd In fm.cFoodRuleProdList
+        For Each foodRule As cFoodRule In _entity.cFoodRuleList
+            For Each food As cFoodRuleProd In foodRule.cFoodRuleProdList
                 ' Items whose product ID has no category keep the name they already had.
-                If _foodItemHashtable.Contains(w.Prod_ID) Then
-                    w.Name = CStr(_foodItemHashtable(w.Prod_ID))
+                If _foodItemHashtable.Contains(food.Prod_ID) Then
+                    food.Name = CStr(_foodItemHashtable(food.Prod_ID))
                 End If
             Next
             ' Sorting runs after naming, since the order is by the names just filled in.
-            fm.cFoodRuleProdList.SortList("Name", System.ComponentModel.ListSortDirection.Ascending)
+            foodRule.cFoodRuleProdList.SortList("Name", System.ComponentModel.ListSortDirection.Ascending)
         Next
     End Sub
 
@@ -733,7 +733,6 @@ Public Class FoodRuleViewPresenter
         Dim translatorService As IEntityTranslatorService = Me.WorkItem.Services.Get(Of IEntityTranslatorService)(True)
         For Each t As IEntityTranslator In translators
             translatorService.RemoveEntityTranslator(t)
-            t = Nothing
         Next
     End Sub
 #End Region
