@@ -1,7 +1,7 @@
 Imports TALMEBEX.FoodRules.Interface.BusinessEntities
 
 ''' <summary>
-''' Issue 3: the Food Rule screen's jobs, through its own controls as the shell builds it.
+''' The Food Rule screen's jobs, through its own controls as the shell builds it.
 ''' </summary>
 Public Class FoodRuleScreenTests
 

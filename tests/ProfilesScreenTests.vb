@@ -1,7 +1,7 @@
 Imports TALMEBEX.FoodRules.Interface.BusinessEntities
 
 ''' <summary>
-''' Issue 4: the Rule Participant Profiles screen's jobs, opened from the shell's tree.
+''' The Rule Participant Profiles screen's jobs, opened from the shell's tree.
 ''' </summary>
 Public Class ProfilesScreenTests
 

@@ -2,7 +2,7 @@ Imports TALMEBEX.FoodRules.Interface.BusinessEntities
 Imports TALMEBEX.StandIns
 
 ''' <summary>
-''' Issue 5: moving between the two screens, and closing the window with unsaved changes.
+''' Moving between the two screens, and closing the window with unsaved changes.
 ''' </summary>
 Public Class ShellTests
 

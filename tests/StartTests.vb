@@ -1,5 +1,5 @@
 ''' <summary>
-''' Issue 2: the program starts on the Food Rule screen.
+''' The program starts on the Food Rule screen.
 ''' </summary>
 Public Class StartTests
 
