@@ -7,20 +7,16 @@ Imports System.Reflection
 Namespace Global.Microsoft.Practices.EnterpriseLibrary.Validation
 
     ''' <summary>
-    ''' One validation failure: its message, the object and member it is about, and a tag.
+    ''' One validation failure: its message and the member it is about.
     ''' </summary>
     Public Class ValidationResult
 
         Private ReadOnly _message As String
-        Private ReadOnly _target As Object
         Private ReadOnly _key As String
-        Private ReadOnly _tag As String
 
         Public Sub New(ByVal message As String, ByVal target As Object, ByVal key As String, ByVal tag As String, ByVal validator As Object)
             _message = message
-            _target = target
             _key = key
-            _tag = tag
         End Sub
 
         Public ReadOnly Property Message() As String
@@ -29,21 +25,9 @@ Namespace Global.Microsoft.Practices.EnterpriseLibrary.Validation
             End Get
         End Property
 
-        Public ReadOnly Property Target() As Object
-            Get
-                Return _target
-            End Get
-        End Property
-
         Public ReadOnly Property Key() As String
             Get
                 Return _key
-            End Get
-        End Property
-
-        Public ReadOnly Property Tag() As String
-            Get
-                Return _tag
             End Get
         End Property
 
@@ -67,21 +51,6 @@ Namespace Global.Microsoft.Practices.EnterpriseLibrary.Validation
         Public Sub AddAllResults(ByVal results As IEnumerable(Of ValidationResult))
             If results IsNot Nothing Then _results.AddRange(results)
         End Sub
-
-        ''' <summary>
-        ''' True when there are no results.
-        ''' </summary>
-        Public ReadOnly Property IsValid() As Boolean
-            Get
-                Return _results.Count = 0
-            End Get
-        End Property
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return _results.Count
-            End Get
-        End Property
 
         Public Function GetEnumerator() As IEnumerator(Of ValidationResult) Implements IEnumerable(Of ValidationResult).GetEnumerator
             Return _results.GetEnumerator()

@@ -224,27 +224,12 @@ Namespace Global.TALMEBEX.CacheConfigController.Services
 
     ''' <summary>
     ''' Stands for the cache-configuration server. A plain stand-in: the real cache server is not
-    ''' rebuilt; it only counts the notices that the food-rule cache is stale.
+    ''' rebuilt, so the notice that the food-rule cache is stale goes nowhere.
     ''' </summary>
     Public Class CacheConfigService
         Implements ICacheConfigService
 
-        Private _foodRuleUpdates As Integer
-
-        Public Sub New()
-        End Sub
-
-        ''' <summary>
-        ''' How many times UpdateFoodRule was called.
-        ''' </summary>
-        Public ReadOnly Property FoodRuleUpdates() As Integer
-            Get
-                Return _foodRuleUpdates
-            End Get
-        End Property
-
         Public Sub UpdateFoodRule() Implements ICacheConfigService.UpdateFoodRule
-            _foodRuleUpdates += 1
         End Sub
 
     End Class
