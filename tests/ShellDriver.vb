@@ -45,15 +45,24 @@ Public Class ShellDriver
         Next
     End Sub
 
+    ''' <summary>
+    ''' The view in the shell's workspace, or Nothing.
+    ''' </summary>
+    Public ReadOnly Property View() As Form
+        Get
+            Return Shell.pnlWorkspace.Controls.OfType(Of Form)().SingleOrDefault()
+        End Get
+    End Property
+
     Public ReadOnly Property FoodRules() As FoodRuleView
         Get
-            Return DirectCast(Shell.CurrentView, FoodRuleView)
+            Return DirectCast(View, FoodRuleView)
         End Get
     End Property
 
     Public ReadOnly Property Profiles() As RuleParticipantProfiles
         Get
-            Return DirectCast(Shell.CurrentView, RuleParticipantProfiles)
+            Return DirectCast(View, RuleParticipantProfiles)
         End Get
     End Property
 

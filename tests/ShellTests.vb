@@ -15,7 +15,7 @@ Public Class ShellTests
             driver.Type(view.txtRuleName, "")
             Dim texts As List(Of String) = ShellDriver.Answering(Sub() driver.ChooseNode("nodeRuleParticipantProfiles"), DialogResult.OK)
             Assert.Contains("Rule Name is required.", texts.Single())
-            Assert.Same(view, driver.Shell.CurrentView)
+            Assert.Same(view, driver.View)
             Assert.Equal("nodeFoodRule", driver.Shell.tvwNavigation.SelectedNode.Name)
             driver.Type(view.txtRuleName, "Infant Breastfed")
             driver.ChooseNode("nodeRuleParticipantProfiles")
@@ -39,7 +39,7 @@ Public Class ShellTests
                 Dim texts As List(Of String) = ShellDriver.Answering(Sub() driver.Shell.Close(), answer)
                 Assert.Equal({"Do you want to save your changes?"}, texts)
                 Assert.Equal(answer = DialogResult.Cancel, driver.Shell.Visible)
-                Assert.Equal(answer = DialogResult.Cancel, driver.Shell.CurrentView IsNot Nothing)
+                Assert.Equal(answer = DialogResult.Cancel, driver.View IsNot Nothing)
                 Assert.Equal(If(answer = DialogResult.Yes, "Child Standard 2", "Child Standard"), FoodManagementData.Load().FoodRules(0).Name)
                 If answer = DialogResult.Cancel Then Assert.Equal("nodeRuleParticipantProfiles", driver.Shell.tvwNavigation.SelectedNode.Name)
             End Using

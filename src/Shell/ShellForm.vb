@@ -44,15 +44,6 @@ Public Class ShellForm
     ''' </summary>
     Public Property ModuleWorkItem() As WorkItem
 
-    ''' <summary>
-    ''' The view in the workspace, or Nothing.
-    ''' </summary>
-    Friend ReadOnly Property CurrentView() As Form
-        Get
-            Return _view
-        End Get
-    End Property
-
     Protected Overrides Sub OnLoad(ByVal e As System.EventArgs)
         MyBase.OnLoad(e)
         SelectNode("nodeFoodRule")
