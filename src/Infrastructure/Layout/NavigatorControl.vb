@@ -19,7 +19,6 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
 
         Private _flow As FlowLayoutPanel
         Private WithEvents _bindingSource As BindingSource
-        Private _ownerForm As BaseClass_Navigator_Form
 
         Private _displayMember As String = String.Empty
         Private _valueMember As String = String.Empty
@@ -84,19 +83,9 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
 #Region " Properties "
 
         ''' <summary>
-        ''' The form whose hooks the buttons call; set by the form. When not set, FindForm() is used.
+        ''' The form whose hooks the buttons call; set by the form that holds the navigator.
         ''' </summary>
         Friend Property OwnerForm() As BaseClass_Navigator_Form
-            Get
-                If Not _ownerForm Is Nothing Then
-                    Return _ownerForm
-                End If
-                Return TryCast(Me.FindForm(), BaseClass_Navigator_Form)
-            End Get
-            Set(ByVal value As BaseClass_Navigator_Form)
-                _ownerForm = value
-            End Set
-        End Property
 
         Public Property NavigatorLabelText() As String
             Get
@@ -314,7 +303,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
         ''' change made there would write the old text into the new record.
         ''' </summary>
         Private Shared Sub ValidateCurrent(ByVal form As BaseClass_Navigator_Form)
-            If Not form Is Nothing AndAlso Not form.txtFocus Is Nothing AndAlso form.txtFocus.CanFocus Then
+            If form.txtFocus.CanFocus Then
                 form.txtFocus.Focus()
             End If
         End Sub
@@ -330,9 +319,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
 
             ' Set before AddNew so the view's position handlers see the add in progress.
             Me.CurrentlyAdding = True
-            If Not form Is Nothing Then
-                form.NavigatorSetEnableValidate(True)
-            End If
+            form.NavigatorSetEnableValidate(True)
 
             ' The view's AddingNew handler supplies the new object (and may focus a bound box).
             Dim item As Object = _bindingSource.AddNew()
@@ -349,9 +336,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
                 OnCurrentChangedMethod.Invoke(_bindingSource.CurrencyManager, New Object() {System.EventArgs.Empty})
             End If
 
-            If Not form Is Nothing Then
-                form.NavigatorMakeReadOnly(False)
-            End If
+            form.NavigatorMakeReadOnly(False)
             RefreshButtons()
         End Sub
 
@@ -359,19 +344,14 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
             Dim form As BaseClass_Navigator_Form = Me.OwnerForm
 
             Me.CurrentlyEditing = True
-            If Not form Is Nothing Then
-                form.NavigatorSetEnableValidate(True)
-                form.NavigatorMakeReadOnly(False)
-                form.NavigatorEditItemClick()
-            End If
+            form.NavigatorSetEnableValidate(True)
+            form.NavigatorMakeReadOnly(False)
+            form.NavigatorEditItemClick()
             RefreshButtons()
         End Sub
 
         Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnDelete.Click
             Dim form As BaseClass_Navigator_Form = Me.OwnerForm
-            If form Is Nothing Then
-                Return
-            End If
 
             ValidateCurrent(form)
 
@@ -390,9 +370,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
             ValidateCurrent(form)
 
             ' The hook runs first so the view can mark the coming position change as a navigator move.
-            If Not form Is Nothing Then
-                form.NavigatorMovePreviousItemClick()
-            End If
+            form.NavigatorMovePreviousItemClick()
             If Not _bindingSource Is Nothing Then
                 _bindingSource.MovePrevious()
             End If
@@ -403,9 +381,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
             Dim form As BaseClass_Navigator_Form = Me.OwnerForm
 
             ValidateCurrent(form)
-            If Not form Is Nothing Then
-                form.NavigatorMoveNextItemClick()
-            End If
+            form.NavigatorMoveNextItemClick()
             If Not _bindingSource Is Nothing Then
                 _bindingSource.MoveNext()
             End If
