@@ -18,8 +18,6 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         Public WithEvents btnRemove As Button
 
         Private _readonly As Boolean
-        Private _image4AddButton As Image
-        Private _image4RemoveButton As Image
 
         ''' <summary>
         ''' Raised before Add changes the lists; the handler reads fromSelectionListListBox.SelectedItems.
@@ -153,20 +151,18 @@ Namespace Global.TALMEBEX.Infrastructure.Control
 
         Public Property Image4AddButton() As Image
             Get
-                Return _image4AddButton
+                Return btnAdd.Image
             End Get
             Set(ByVal value As Image)
-                _image4AddButton = value
                 btnAdd.Image = value
             End Set
         End Property
 
         Public Property Image4RemoveButton() As Image
             Get
-                Return _image4RemoveButton
+                Return btnRemove.Image
             End Get
             Set(ByVal value As Image)
-                _image4RemoveButton = value
                 btnRemove.Image = value
             End Set
         End Property

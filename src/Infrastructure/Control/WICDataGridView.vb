@@ -8,8 +8,6 @@ Namespace Global.TALMEBEX.Infrastructure.Control
     Public Class WICDataGridView
         Inherits DataGridView
 
-        Private _rowEditing As Integer = -1
-        Private _rowValid As Boolean = True
         Private _listManager As CurrencyManager
 
         Public Sub New()
@@ -30,26 +28,12 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' <summary>
         ''' The index of the row in edit, -1 when none.
         ''' </summary>
-        Public Property RowEditing() As Integer
-            Get
-                Return _rowEditing
-            End Get
-            Set(ByVal value As Integer)
-                _rowEditing = value
-            End Set
-        End Property
+        Public Property RowEditing() As Integer = -1
 
         ''' <summary>
         ''' Whether the view found the row in edit valid.
         ''' </summary>
-        Public Property RowValid() As Boolean
-            Get
-                Return _rowValid
-            End Get
-            Set(ByVal value As Boolean)
-                _rowValid = value
-            End Set
-        End Property
+        Public Property RowValid() As Boolean = True
 
         ''' <summary>
         ''' Applies the product's plain grid style.
@@ -64,16 +48,16 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' The item bound to the row in edit, or Nothing when no row is in edit.
         ''' </summary>
         Public Function CurrentEditItem(Of T As Class)() As T
-            If _rowEditing < 0 OrElse _rowEditing >= Me.Rows.Count Then
+            If RowEditing < 0 OrElse RowEditing >= Me.Rows.Count Then
                 Return Nothing
             End If
-            Return TryCast(Me.Rows(_rowEditing).DataBoundItem, T)
+            Return TryCast(Me.Rows(RowEditing).DataBoundItem, T)
         End Function
 
         Protected Overrides Sub OnCellBeginEdit(ByVal e As DataGridViewCellCancelEventArgs)
             MyBase.OnCellBeginEdit(e)
             If Not e.Cancel Then
-                _rowEditing = e.RowIndex
+                RowEditing = e.RowIndex
             End If
         End Sub
 

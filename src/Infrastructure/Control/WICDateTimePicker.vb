@@ -8,7 +8,6 @@ Namespace Global.TALMEBEX.Infrastructure.Control
 
         Public Enum BindTypes
             DateOnly
-            DateTimeOffset
         End Enum
 
         Public Enum DateTypes

@@ -11,12 +11,9 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' The settings of one control.
         ''' </summary>
         Private Class Settings
-            Public Required As Boolean
-            Public NeverResize As Boolean
             Public CanBeNegative As Boolean
             Public IntegerLength As Byte
             Public ValueType As AcceptedType = AcceptedType.GenericString
-            Public Toggle As Boolean
             Public KeyPressHooked As Boolean
         End Class
 
@@ -46,23 +43,21 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' A required label is shown in red, any other in the normal text color.
         ''' </summary>
         Public Sub SetRequired(ByVal control As System.Windows.Forms.Control, ByVal value As Boolean)
-            If control Is Nothing Then Return
-            GetSettings(control).Required = value
             If TypeOf control Is Label Then
                 control.ForeColor = If(value, Color.Red, SystemColors.ControlText)
             End If
         End Sub
 
+        ''' <summary>
+        ''' The views' layout is fixed, so this setting changes nothing.
+        ''' </summary>
         Public Sub SetNeverResize(ByVal control As System.Windows.Forms.Control, ByVal value As Boolean)
-            If control Is Nothing Then Return
-            GetSettings(control).NeverResize = value
         End Sub
 
         ''' <summary>
         ''' Whether an Int32c text box accepts a leading '-'.
         ''' </summary>
         Public Sub SetCanBeNegative(ByVal control As System.Windows.Forms.Control, ByVal value As Boolean)
-            If control Is Nothing Then Return
             GetSettings(control).CanBeNegative = value
         End Sub
 
@@ -70,12 +65,10 @@ Namespace Global.TALMEBEX.Infrastructure.Control
         ''' The most digits an Int32c text box accepts before the decimal point; 0 means no limit.
         ''' </summary>
         Public Sub SetIntegerLength(ByVal control As System.Windows.Forms.Control, ByVal value As Byte)
-            If control Is Nothing Then Return
             GetSettings(control).IntegerLength = value
         End Sub
 
         Public Sub SetValueType(ByVal control As System.Windows.Forms.Control, ByVal value As AcceptedType)
-            If control Is Nothing Then Return
             Dim aSettings As Settings = GetSettings(control)
             aSettings.ValueType = value
             If TypeOf control Is TextBox AndAlso Not aSettings.KeyPressHooked Then
@@ -84,9 +77,10 @@ Namespace Global.TALMEBEX.Infrastructure.Control
             End If
         End Sub
 
+        ''' <summary>
+        ''' No view reads this setting, so it changes nothing.
+        ''' </summary>
         Public Sub SetToggle(ByVal control As System.Windows.Forms.Control, ByVal value As Boolean)
-            If control Is Nothing Then Return
-            GetSettings(control).Toggle = value
         End Sub
 
         ''' <summary>

@@ -9,7 +9,6 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
         Inherits Form
 
         Private _lblHeader As Label
-        Private _viewName As String = String.Empty
 
         ''' <summary>
         ''' Shows the last modify date of the current record; derived views bind or set its Text.
@@ -90,14 +89,7 @@ Namespace Global.TALMEBEX.Infrastructure.Layout
         ''' <summary>
         ''' The name the security service knows the view by.
         ''' </summary>
-        Public Property ViewName() As String
-            Get
-                Return _viewName
-            End Get
-            Set(ByVal value As String)
-                _viewName = value
-            End Set
-        End Property
+        Public Property ViewName() As String = String.Empty
 
         ''' <summary>
         ''' Locks (True) or unlocks (False) the view's editable controls. The base does nothing.
