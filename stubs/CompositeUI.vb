@@ -283,8 +283,6 @@ Namespace Global.Microsoft.Practices.CompositeUI.EventBroker
     ''' Where a subscription runs. All subscriptions run on the caller's thread here.
     ''' </summary>
     Public Enum ThreadOption
-        Publisher
-        Background
         UserInterface
     End Enum
 
@@ -293,8 +291,6 @@ Namespace Global.Microsoft.Practices.CompositeUI.EventBroker
     ''' </summary>
     Public Enum PublicationScope
         [Global]
-        WorkItem
-        Descendants
     End Enum
 
     ''' <summary>

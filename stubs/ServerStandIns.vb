@@ -26,9 +26,6 @@ Namespace Global.TALMEBEX.FoodManagementProxyService.Services
     Public Class FoodManagementProxyService
         Implements IFoodManagementProxyService
 
-        Public Sub New()
-        End Sub
-
         ''' <summary>
         ''' All stored rules (with foods and profile links), one category per product, and all
         ''' profiles; every row Unchanged, as read.
@@ -110,9 +107,6 @@ Namespace Global.TALMEBEX.ErrorMessageController.Services
     Public Class ErrorMessageService
         Implements IErrorMessageService
 
-        Public Sub New()
-        End Sub
-
         ''' <summary>
         ''' A new copy of the stored message, since callers format its text in place.
         ''' </summary>
@@ -136,9 +130,6 @@ Namespace Global.TALMEBEX.CodeController.Services
     Public Class CodeService
         Implements ICodeService
 
-        Public Sub New()
-        End Sub
-
         Public Function GetCodeDescription(ByVal tableNumber As Integer, ByVal code As String) As String Implements ICodeService.GetCodeDescription
             Dim row As CodeRow = FoodManagementData.Load().Codes.FirstOrDefault(Function(c) c.TableNr = tableNumber AndAlso c.Code = code)
             Return If(row Is Nothing, String.Empty, row.Description)
@@ -155,9 +146,6 @@ Namespace Global.TALMEBEX.SystemParameterController.Services
     ''' </summary>
     Public Class SystemParameterService
         Implements ISystemParameterService
-
-        Public Sub New()
-        End Sub
 
         Public Function GetSystemParameter(ByVal name As String) As cSystemParameter Implements ISystemParameterService.GetSystemParameter
             Dim stored As cSystemParameter = FoodManagementData.Load().SystemParameters.FirstOrDefault(Function(p) p.Name = name)
@@ -176,9 +164,6 @@ Namespace Global.TALMEBEX.FoodRuleController.Services
     ''' </summary>
     Public Class FoodRuleService
         Implements IFoodRuleService
-
-        Public Sub New()
-        End Sub
 
         ''' <summary>
         ''' Every product of a requested scope (local, statewide).
@@ -208,9 +193,6 @@ Namespace Global.TALMEBEX.SecurityController.Services
     ''' </summary>
     Public Class SecurityService
         Implements ISecurityService
-
-        Public Sub New()
-        End Sub
 
         Public Function GetUnitPermission(ByVal viewName As String) As IUnitAccess Implements ISecurityService.GetUnitPermission
             Return FoodManagementData.Load().Permissions.FirstOrDefault(Function(p) p.ViewName = viewName)
@@ -246,9 +228,6 @@ Namespace Global.TALMEBEX.LoginController.Services
         Implements ILoginService
 
         Private ReadOnly _sessionID As Guid = Guid.NewGuid()
-
-        Public Sub New()
-        End Sub
 
         ''' <summary>
         ''' The signed-in staff member's ID; Guid.Empty when none is signed in.
